@@ -91,10 +91,10 @@ Public Class MainTests
     Public Sub ButtonPicksAFolderWithOkAndKeepsItOnCancel()
         Dim other = IO.Directory.CreateDirectory(IO.Path.Combine(root, "other")).FullName
         form.TextBox1.Text = root
-        Dim captions = Answer("OK", dest)
+        Answer("OK", dest)
         form.Button1.PerformClick()
         Assert.Equal(dest, form.TextBox1.Text)
-        captions = Answer("Cancel", other)
+        Dim captions = Answer("Cancel", other)
         form.Button1.PerformClick()
         Assert.Equal(dest, form.TextBox1.Text)
         Assert.Equal(1, captions.Count)
