@@ -159,6 +159,8 @@ Public Class Main
             End If
 
         Catch ex As Exception
+            ' A folder that can't be read ends the drop in the caller, not with 終了.
+            Throw
         End Try
     End Sub
     ''' <summary>

@@ -121,6 +121,14 @@ Public Class MainTests
         Assert.Equal({"a.txt", "b.dat", "c", "d.log"}, Moved())
         Assert.Equal("in/sub/deep/c", IO.File.ReadAllText(IO.Path.Combine(dest, "c")))
         Assert.Equal({"集中"}, captions)
+
+        ' A subfolder named in Shift_JIS (集) can't be read under Mono: the drop ends with no 終了.
+        Dim unreadable = Sub(command As String) Process.Start("bash", "-c """ & command & " " & IO.Path.Combine(root, "bad") & "/$'\x8f\x57'""").WaitForExit()
+        MakeFile("bad/e.txt")
+        unreadable("mkdir")
+        Assert.Empty(Gather(IO.Path.Combine(root, "bad")))
+        unreadable("rmdir")
+        Assert.True(IO.File.Exists(IO.Path.Combine(root, "bad/e.txt")))
     End Sub
 
     <Fact>
