@@ -6,13 +6,13 @@ Public Class Main
         Dim i, os As Long
         Dim NewPath As String
         Dim files As ArrayList
-        Dim tyuihun As Object
+        Dim extension As Object
 
         Try
             files = New ArrayList
 
             '拡張子を持つ文字列の取得
-            tyuihun = StrConv(Replace(TextBox2.Text, ".", ""), vbLowerCase)
+            extension = StrConv(Replace(TextBox2.Text, ".", ""), vbLowerCase)
             ' The destination is checked before scanning, so nothing is moved when it is missing.
             If Not System.IO.Directory.Exists(TextBox1.Text) Then
                 MsgBox("ディレクトリが存在しません", MsgBoxStyle.Exclamation, "エラー")
@@ -29,10 +29,10 @@ Public Class Main
             For i = 0 To UBound(Patth)
                 'ファイルであるか処理する。
                 If IO.File.Exists(Patth(i)) Then
-                    If tyuihun <> "*" Then
+                    If extension <> "*" Then
                         ' GetExtension keeps the leading dot, so the dot is added back. Both sides
                         ' are lowered to ignore case.
-                        If StrConv(System.IO.Path.GetExtension(Patth(i)), vbLowerCase) = "." + tyuihun Then
+                        If StrConv(System.IO.Path.GetExtension(Patth(i)), vbLowerCase) = "." + extension Then
                             files.Add(Patth(i))
                         End If
                     Else
@@ -44,7 +44,7 @@ Public Class Main
                     ' With "*" this becomes "*.*", which GetFiles treats as every file. A
                     ' three-letter pattern such as "*.txt" also matches longer extensions like
                     ' ".txtx", unlike the exact comparison used for dropped files.
-                    GetAllFile(Patth(i), files, "*." + tyuihun)
+                    GetAllFile(Patth(i), files, "*." + extension)
                 End If
             Next
 
