@@ -3,7 +3,7 @@ Public Class Main
         Dim Patth() As String
         Dim name As String
         Dim ext As String
-        Dim i, os As Long
+        Dim i, number As Long
         Dim NewPath As String
         Dim files As ArrayList
         Dim extension As Object
@@ -53,15 +53,15 @@ Public Class Main
 
                 name = System.IO.Path.GetFileNameWithoutExtension(files.Item(i))
                 ext = System.IO.Path.GetExtension(files.Item(i))
-                os = 0
+                number = 0
                 NewPath = System.IO.Path.Combine(TextBox1.Text, name + ext)
 
                 '新しいファイルパスを作成する。同じ名前があれば連番を付ける。
                 Do Until Not System.IO.File.Exists(NewPath)
                     ' Numbering starts at 0 and is tried only after the plain name is taken. If
                     ' a.txt and a_0.txt exist, the file becomes a_1.txt.
-                    NewPath = System.IO.Path.Combine(TextBox1.Text, name + "_" + os.ToString + ext)
-                    os += 1
+                    NewPath = System.IO.Path.Combine(TextBox1.Text, name + "_" + number.ToString + ext)
+                    number += 1
                 Loop
 
                 '作成した新しいファイルパスに移動する。
