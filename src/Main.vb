@@ -124,7 +124,7 @@ Public Class Main
     ''' GetSubFolder already flattens every nested folder into the list, so each GetFiles call here
     ''' looks at one folder only.
     ''' </summary>
-    Sub GetAllFile(ByVal FileName As String, ByRef ErFile As ArrayList, ByVal Ext As String)
+    Sub GetAllFile(ByVal Folder As String, ByRef FileList As ArrayList, ByVal Ext As String)
         'ファイルすべてを取得する
         Dim file() As String
         Dim SubFolder As ArrayList
@@ -134,26 +134,26 @@ Public Class Main
             SubFolder = New ArrayList
 
             'ルートディレクトリとして存在すれば処理する。
-            If System.IO.Directory.Exists(FileName) Then
+            If System.IO.Directory.Exists(Folder) Then
 
                 'サブフォルダを列挙する
-                GetSubFolder(FileName, SubFolder)
+                GetSubFolder(Folder, SubFolder)
 
                 'フォルダにあるすべてのファイルを取得
-                file = System.IO.Directory.GetFiles(FileName, Ext)
+                file = System.IO.Directory.GetFiles(Folder, Ext)
 
-                'ファイル名を取得し、ErFileに追加する
+                'ファイル名を取得し、FileListに追加する
                 For i = 0 To UBound(file)
-                    ErFile.Add(file(i))
+                    FileList.Add(file(i))
                 Next
 
                 'サブフォルダにあるすべてのファイルを取得
                 For i = 0 To SubFolder.Count - 1
                     file = System.IO.Directory.GetFiles(SubFolder.Item(i), Ext)
 
-                    'すべてのパスを取得し、ErFileに追加する
+                    'すべてのパスを取得し、FileListに追加する
                     For pp = 0 To UBound(file)
-                        ErFile.Add(file(pp))
+                        FileList.Add(file(pp))
                     Next
                 Next
             End If
