@@ -1,6 +1,6 @@
 Public Class Main
     Private Sub Main_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragDrop
-        Dim Patth() As String
+        Dim Paths() As String
         Dim name As String
         Dim ext As String
         Dim i, number As Long
@@ -20,31 +20,31 @@ Public Class Main
             End If
 
             '複数のファイル・フォルダを持った配列の作成
-            ReDim Patth(UBound(e.Data.GetData(DataFormats.FileDrop)))
-            For i = 0 To UBound(Patth)
-                Patth(i) = e.Data.GetData(DataFormats.FileDrop)(i)
+            ReDim Paths(UBound(e.Data.GetData(DataFormats.FileDrop)))
+            For i = 0 To UBound(Paths)
+                Paths(i) = e.Data.GetData(DataFormats.FileDrop)(i)
             Next
 
             '既存のすべてのファイルを取得
-            For i = 0 To UBound(Patth)
+            For i = 0 To UBound(Paths)
                 'ファイルであるか処理する。
-                If IO.File.Exists(Patth(i)) Then
+                If IO.File.Exists(Paths(i)) Then
                     If extension <> "*" Then
                         ' GetExtension keeps the leading dot, so the dot is added back. Both sides
                         ' are lowered to ignore case.
-                        If StrConv(System.IO.Path.GetExtension(Patth(i)), vbLowerCase) = "." + extension Then
-                            files.Add(Patth(i))
+                        If StrConv(System.IO.Path.GetExtension(Paths(i)), vbLowerCase) = "." + extension Then
+                            files.Add(Paths(i))
                         End If
                     Else
-                        files.Add(Patth(i))
+                        files.Add(Paths(i))
                     End If
 
                     'フォルダであるか処理する
-                ElseIf IO.Directory.Exists(Patth(i)) Then
+                ElseIf IO.Directory.Exists(Paths(i)) Then
                     ' With "*" this becomes "*.*", which GetFiles treats as every file. A
                     ' three-letter pattern such as "*.txt" also matches longer extensions like
                     ' ".txtx", unlike the exact comparison used for dropped files.
-                    GetAllFile(Patth(i), files, "*." + extension)
+                    GetAllFile(Paths(i), files, "*." + extension)
                 End If
             Next
 
@@ -73,9 +73,9 @@ Public Class Main
             If CheckBox1.Checked = True Then
                 ' This runs after all moves, so only dropped folders are checked, never dropped
                 ' files.
-                For i = 0 To UBound(Patth)
-                    If System.IO.Directory.Exists(Patth(i)) Then
-                        EraseFolder(Patth(i))
+                For i = 0 To UBound(Paths)
+                    If System.IO.Directory.Exists(Paths(i)) Then
+                        EraseFolder(Paths(i))
                     End If
                 Next
             End If
